@@ -116,10 +116,9 @@ Public Class MainWindow
 				End If
 			End If
 
-			If clsSettings.Audio Then
+			If clsSettings.Subtitles Then
 				If Profile.NumberOfSubtitles > 0 Then
-					' This depends on "Audio" having been added just above. Both checks sit under
-					' the same setting, so they merge into one entry.
+					' When "Audio" was added just above, both merge into one entry.
 					If lngList.Contains("Audio") Then
 						lngList.Remove("Audio")
 						lngList.Add("Audio and Subtitles")

@@ -6,6 +6,7 @@ Module NumberExtensions
     ''' <param name="number">The number to convert.</param>
     ''' <returns>A <see cref="String"/> representing
     ''' the number in English words.</returns>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToWords(number As Int32) As String
 
         ' Zero is returned in lowercase, unlike other results.

@@ -298,6 +298,8 @@ Public Class clsSettings
 
                 .SetValue(cUseHttpJolie, UseHTTPJolie.ToString)
                 .SetValue(cUseLocalIP, UseLocalIP.ToString)
+                .SetValue(cIpAddress, If(IpAddress, String.Empty))
+                .SetValue(cPortNum, PortNum.ToString)
 
                 .SetValue(cDiscIds, DiscIds.ToString)
                 .SetValue(cEasterEggs, EasterEggs.ToString)

@@ -47,7 +47,7 @@ Partial Public Class winSettings
             clsSettings.Fantasy = chkFantasy.IsChecked
             clsSettings.FilmNoir = chkFilmNoir.IsChecked
             clsSettings.Horror = chkHorror.IsChecked
-            clsSettings.Horror = chkMartialArts.IsChecked
+            clsSettings.MartialArts = chkMartialArts.IsChecked
             clsSettings.Music = chkMusic.IsChecked
             clsSettings.Musical = chkMusical.IsChecked
             clsSettings.Romance = chkRomance.IsChecked
@@ -207,7 +207,7 @@ Partial Public Class winSettings
             chkFantasy.IsChecked = clsSettings.Fantasy
             chkFilmNoir.IsChecked = clsSettings.FilmNoir
             chkHorror.IsChecked = clsSettings.Horror
-            chkMartialArts.IsChecked = clsSettings.Horror
+            chkMartialArts.IsChecked = clsSettings.MartialArts
             chkMusic.IsChecked = clsSettings.Music
             chkMusical.IsChecked = clsSettings.Musical
             chkRomance.IsChecked = clsSettings.Romance
