@@ -35,7 +35,7 @@ Module Program
                 StatusCode = 200
             ElseIf Request.Url.AbsolutePath = "/SelectDVDByProfileID" AndAlso ProfileID <> String.Empty Then
                 Dim ForEditing As Boolean = String.Equals(Request.QueryString("Edit"), "True", StringComparison.OrdinalIgnoreCase)
-                Console.WriteLine("Selected profile {0}{1}", ProfileID, If(ForEditing, " for editing", String.Empty))
+                Console.WriteLine("Selected profile {0}, for editing: {1}", ProfileID, ForEditing)
                 Body = "OK"
                 StatusCode = 200
             End If
