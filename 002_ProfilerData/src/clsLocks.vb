@@ -229,10 +229,8 @@ Public Class clsLocks
     Public Sub SetLocks(ByVal Locks As XmlNode)
         Try
             If Locks IsNot Nothing Then
-                ' GetValue returns a String that Visual Basic converts to Boolean here. The text
-                ' must read True or False in any case, or be a number where zero means False. The
-                ' steps run in order, so an exception on one field ends the run and the flags
-                ' below it keep their earlier values.
+                ' GetValue gives each flag on its own, so a missing, empty or unreadable one
+                ' reads False and the flags below it are still read.
                 Entire = GetValue(Locks, "Entire")
                 Covers = GetValue(Locks, "Covers")
                 Title = GetValue(Locks, "Title")
@@ -268,11 +266,12 @@ Public Class clsLocks
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Returns the inner text of the first child matching NodeName, or String.Empty when there is
-    ''' none. NodeName is used as an XPath relative to Node, so a plain name only matches direct
-    ''' child elements.
+    ''' Converts the inner text of the first child matching NodeName to a Boolean: True or False in
+    ''' any case, or a number where zero means False. A missing or empty child gives False.
+    ''' NodeName is used as an XPath relative to Node, so a plain name only matches direct child
+    ''' elements.
     ''' </summary>
-    Private Function GetValue(ByVal Node As XmlNode, ByVal NodeName As String) As String
+    Private Function GetValue(ByVal Node As XmlNode, ByVal NodeName As String) As Boolean
         Try
             Dim ret As String = String.Empty
             Dim nodRet As XmlNode
@@ -280,10 +279,10 @@ Public Class clsLocks
             ' InnerText joins all descendant text, so <Cast>True</Cast> gives "True" while an
             ' empty element gives "".
             If nodRet IsNot Nothing Then ret = nodRet.InnerText
-            Return ret
+            Return ret <> String.Empty AndAlso CBool(ret)
         Catch ex As Exception
             clsError.ShowError(ex)
-            Return String.Empty
+            Return False
         End Try
     End Function
 

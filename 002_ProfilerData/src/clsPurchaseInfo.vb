@@ -88,17 +88,17 @@ Public Class clsPurchaseInfo
             ' A missing or empty PurchaseDate falls back to this default text; text that does not
             ' convert to Date throws into the Catch.
             Me.PurchaseDate = GetValue(PurchaseInfo, "PurchaseDate", "#12:00:00 AM#")
-            ' The element text is converted implicitly to Boolean, so text that does not convert
-            ' throws before price and gift giver are set.
-            Me.ReceivedAsGift = GetValue(PurchaseInfo, "ReceivedAsGift")
+            ' A missing or empty element reads False; other text that does not convert throws
+            ' before price and gift giver are set.
+            Me.ReceivedAsGift = GetFlag(PurchaseInfo, "ReceivedAsGift")
             Dim amount As New clsAmount
             amount.SetAmount(PurchasePrice)
             Me.PurchasePrice = amount
             amount.Dispose()
             amount = Nothing
-            ' A missing GiftFrom element or attribute throws here. Index 0 holds the first name
-            ' and index 1 the last name.
-            Dim fm As String() = New String() {GiftFrom.Attributes("FirstName").Value, GiftFrom.Attributes("LastName").Value}
+            ' A missing GiftFrom element or attribute gives an empty name. Index 0 holds the first
+            ' name and index 1 the last name.
+            Dim fm As String() = New String() {GetAttribute(GiftFrom, "FirstName"), GetAttribute(GiftFrom, "LastName")}
             Me.GiftFrom = fm
         Catch ex As Exception
             clsError.ShowError(ex)

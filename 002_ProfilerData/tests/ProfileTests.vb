@@ -156,6 +156,11 @@ Public Class ProfileTests
         Assert.True(Profile.Locks.Title)
         Assert.True(Profile.Locks.Rating)
         Assert.False(Profile.Locks.Entire Or Profile.Locks.Cast)
+
+        ' A missing or empty flag reads False and the flags after it are still read.
+        Dim Sparse As clsProfile = ReadProfile(Dvd("P.2", "<Locks><Covers/><Rating>True</Rating></Locks>"))
+        Assert.False(Sparse.Locks.Entire Or Sparse.Locks.Covers)
+        Assert.True(Sparse.Locks.Rating)
     End Sub
 
 #End Region
