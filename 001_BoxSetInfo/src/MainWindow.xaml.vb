@@ -59,6 +59,13 @@ Public Class MainWindow
 
 	Private Sub m_objData_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
 		Try
+			' A load that a newer one replaced, or that failed, is not examined.
+			If sender IsNot m_objData Then Exit Sub
+			If e.Error IsNot Nothing Then
+				ShowError(e.Error)
+				m_LoadedFile = String.Empty
+				Exit Sub
+			End If
 			' g_Dict must be assigned before ExamineCollection, because every check reads it.
 			g_Dict = m_objData.ProfilerDictionary
 			pbarLoad.Value = 100

@@ -12,16 +12,27 @@ Module NumberExtensions
         ' Zero is returned in lowercase, unlike other results.
         If number = 0 Then Return "zero"
         ' Int32.MinValue makes Math.Abs throw OverflowException.
-        If number < 0 Then Return "minus " & ToWords(Math.Abs(number))
+        If number < 0 Then Return "minus " & ToWords(Math.Abs(number)).ToLower
         Dim words As String = ""
 
+        ' Only the outermost call starts with a capital, so the inner results are lowered.
+        If (number \ 1000000000) > 0 Then
+            words += ToWords(number \ 1000000000).ToLower & " billion "
+            number = number Mod 1000000000
+        End If
+
+        If (number \ 1000000) > 0 Then
+            words += ToWords(number \ 1000000).ToLower & " million "
+            number = number Mod 1000000
+        End If
+
         If (number \ 1000) > 0 Then
-            words += ToWords(number \ 1000) & " thousand "
+            words += ToWords(number \ 1000).ToLower & " thousand "
             number = number Mod 1000
         End If
 
         If (number \ 100) > 0 Then
-            words += ToWords(number \ 100) & " hundred "
+            words += ToWords(number \ 100).ToLower & " hundred "
             number = number Mod 100
         End If
 

@@ -165,7 +165,7 @@ Public Class clsSettings
         Dim IpAddress As String
         Using s As Socket = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.IP)
             ' With no usable route this throws a SocketException. Inside Load, that skips every
-            ' setting after this point.
+            ' setting after this point; Load calls it only when the address is to be detected.
             s.Connect("8.8.8.8", 65530)
             Dim endPoint As IPEndPoint = CType(s.LocalEndPoint, IPEndPoint)
             IpAddress = endPoint.Address.ToString()
@@ -199,78 +199,79 @@ Public Class clsSettings
         Try
             ' CreateSubKey opens the key if it exists and creates it otherwise. That makes Load
             ' the step that guarantees the key exists for Save.
-            Dim RegKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cRegKey)
+            Using RegKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cRegKey)
 
-            With RegKey
-                EditOnDubleClick = CBool(.GetValue(cEdit, "False"))
-                ShowPopup = CBool(.GetValue(cShowPopup, "True"))
-                ' CInt accepts both the DWord that Save writes and a numeric string.
-                RuntimePerMille = CInt(.GetValue(cRuntimePermille, 0))
-                ExclusionTag = CStr(.GetValue(cExclusion, String.Empty))
+                With RegKey
+                    EditOnDubleClick = CBool(.GetValue(cEdit, "False"))
+                    ShowPopup = CBool(.GetValue(cShowPopup, "True"))
+                    ' CInt accepts both the DWord that Save writes and a numeric string.
+                    RuntimePerMille = CInt(.GetValue(cRuntimePermille, 0))
+                    ExclusionTag = CStr(.GetValue(cExclusion, String.Empty))
 
-                UseHTTPJolie = CBool(.GetValue(cUseHttpJolie, "True"))
-                UseLocalIP = CBool(.GetValue(cUseLocalIP, "True"))
-                ' When UseLocalIP is set, any saved address is ignored and the current address is
-                ' detected on every load.
-                If UseLocalIP Then
-                    IpAddress = GetIpAddress()
-                Else
-                    ' The default argument is evaluated before GetValue runs, so detection
-                    ' happens, and can throw, even when a saved address exists.
-                    IpAddress = CStr(.GetValue(cIpAddress, GetIpAddress()))
-                End If
-                PortNum = CInt(.GetValue(cPortNum, 41415))
+                    UseHTTPJolie = CBool(.GetValue(cUseHttpJolie, "True"))
+                    UseLocalIP = CBool(.GetValue(cUseLocalIP, "True"))
+                    ' When UseLocalIP is set, any saved address is ignored and the current address is
+                    ' detected on every load.
+                    If UseLocalIP Then
+                        IpAddress = GetIpAddress()
+                    Else
+                        ' Detection runs only when no address was saved.
+                        IpAddress = CStr(.GetValue(cIpAddress))
+                        If IpAddress Is Nothing Then IpAddress = GetIpAddress()
+                    End If
+                    PortNum = CInt(.GetValue(cPortNum, 41415))
 
-                DiscIds = CBool(.GetValue(cDiscIds, "True"))
-                EasterEggs = CBool(.GetValue(cEasterEggs, "True"))
-                Credits = CBool(.GetValue(cCredits, "True"))
-                Subtitles = CBool(.GetValue(cSubtitles, "True"))
-                Audio = CBool(.GetValue(cAudio, "True"))
-                Features = CBool(.GetValue(cFeatures, "True"))
-                ProdYear = CBool(.GetValue(cProdYear, "True"))
-                RunTime = CBool(.GetValue(cRuntime, "True"))
-                InvalidIDs = CBool(.GetValue(cInvalidIDs, "True"))
-                [Optional] = CBool(.GetValue(cOptional, "False"))
+                    DiscIds = CBool(.GetValue(cDiscIds, "True"))
+                    EasterEggs = CBool(.GetValue(cEasterEggs, "True"))
+                    Credits = CBool(.GetValue(cCredits, "True"))
+                    Subtitles = CBool(.GetValue(cSubtitles, "True"))
+                    Audio = CBool(.GetValue(cAudio, "True"))
+                    Features = CBool(.GetValue(cFeatures, "True"))
+                    ProdYear = CBool(.GetValue(cProdYear, "True"))
+                    RunTime = CBool(.GetValue(cRuntime, "True"))
+                    InvalidIDs = CBool(.GetValue(cInvalidIDs, "True"))
+                    [Optional] = CBool(.GetValue(cOptional, "False"))
 
-                CoO = CBool(.GetValue(cCoO, "True"))
-                Genres = CBool(.GetValue(cGenres, "True"))
-                Video = CBool(.GetValue(cVideo, "True"))
-                Dimensions = CBool(.GetValue(cDimensions, "True"))
-                Color = CBool(.GetValue(cColor, "True"))
-                Studios = CBool(.GetValue(cStudios, "True"))
-                Dynamic = CBool(.GetValue(cDynamic, "False"))
+                    CoO = CBool(.GetValue(cCoO, "True"))
+                    Genres = CBool(.GetValue(cGenres, "True"))
+                    Video = CBool(.GetValue(cVideo, "True"))
+                    Dimensions = CBool(.GetValue(cDimensions, "True"))
+                    Color = CBool(.GetValue(cColor, "True"))
+                    Studios = CBool(.GetValue(cStudios, "True"))
+                    Dynamic = CBool(.GetValue(cDynamic, "False"))
 
-                Accessories = GetThreeState(cAccessories, RegKey)
+                    Accessories = GetThreeState(cAccessories, RegKey)
 
-                Action = GetThreeState(cAction, RegKey)
-                Adult = GetThreeState(cAdult, RegKey)
-                Adventure = GetThreeState(cAdventure, RegKey)
-                Animation = GetThreeState(cAnimation, RegKey)
-                Anime = GetThreeState(cAnime, RegKey)
-                Childrens = GetThreeState(cChildrens, RegKey)
-                Classic = GetThreeState(cClassic, RegKey)
-                Comedy = GetThreeState(cComedy, RegKey)
-                Crime = GetThreeState(cCrime, RegKey)
-                Disaster = GetThreeState(cDisaster, RegKey)
-                Documentary = GetThreeState(cDocumentary, RegKey)
-                Drama = GetThreeState(cDrama, RegKey)
-                Family = GetThreeState(cFamily, RegKey)
-                Fantasy = GetThreeState(cFantasy, RegKey)
-                FilmNoir = GetThreeState(cFilmNoir, RegKey)
-                Horror = GetThreeState(cHorror, RegKey)
-                MartialArts = GetThreeState(cMartialArts, RegKey)
-                Music = GetThreeState(cMusic, RegKey)
-                Musical = GetThreeState(cMusical, RegKey)
-                Romance = GetThreeState(cRomance, RegKey)
-                ScienceFiction = GetThreeState(cScienceFiction, RegKey)
-                SpecialInterest = GetThreeState(cSpecialInterest, RegKey)
-                Sports = GetThreeState(cSports, RegKey)
-                SuspenseThriller = GetThreeState(cSuspenseThriller, RegKey)
-                Television = GetThreeState(cTelevision, RegKey)
-                War = GetThreeState(cWar, RegKey)
-                Western = GetThreeState(cWestern, RegKey)
+                    Action = GetThreeState(cAction, RegKey)
+                    Adult = GetThreeState(cAdult, RegKey)
+                    Adventure = GetThreeState(cAdventure, RegKey)
+                    Animation = GetThreeState(cAnimation, RegKey)
+                    Anime = GetThreeState(cAnime, RegKey)
+                    Childrens = GetThreeState(cChildrens, RegKey)
+                    Classic = GetThreeState(cClassic, RegKey)
+                    Comedy = GetThreeState(cComedy, RegKey)
+                    Crime = GetThreeState(cCrime, RegKey)
+                    Disaster = GetThreeState(cDisaster, RegKey)
+                    Documentary = GetThreeState(cDocumentary, RegKey)
+                    Drama = GetThreeState(cDrama, RegKey)
+                    Family = GetThreeState(cFamily, RegKey)
+                    Fantasy = GetThreeState(cFantasy, RegKey)
+                    FilmNoir = GetThreeState(cFilmNoir, RegKey)
+                    Horror = GetThreeState(cHorror, RegKey)
+                    MartialArts = GetThreeState(cMartialArts, RegKey)
+                    Music = GetThreeState(cMusic, RegKey)
+                    Musical = GetThreeState(cMusical, RegKey)
+                    Romance = GetThreeState(cRomance, RegKey)
+                    ScienceFiction = GetThreeState(cScienceFiction, RegKey)
+                    SpecialInterest = GetThreeState(cSpecialInterest, RegKey)
+                    Sports = GetThreeState(cSports, RegKey)
+                    SuspenseThriller = GetThreeState(cSuspenseThriller, RegKey)
+                    Television = GetThreeState(cTelevision, RegKey)
+                    War = GetThreeState(cWar, RegKey)
+                    Western = GetThreeState(cWestern, RegKey)
 
-            End With
+                End With
+            End Using
 
         Catch ex As Exception
             ' Errors are reported and not rethrown. Properties assigned before the failure keep
@@ -286,74 +287,75 @@ Public Class clsSettings
             ' OpenSubKey returns Nothing when the key is absent and does not create it, so Load
             ' must have run first. Otherwise the first SetValue fails and the error is only
             ' reported.
-            Dim ReqKey As RegistryKey = Registry.CurrentUser.OpenSubKey(cRegKey, True)
+            Using ReqKey As RegistryKey = Registry.CurrentUser.OpenSubKey(cRegKey, True)
 
-            With ReqKey
-                .SetValue(cEdit, EditOnDubleClick.ToString)
-                .SetValue(cShowPopup, ShowPopup.ToString)
-                ' This is the only value written as a DWord. Every other value is written as a
-                ' string.
-                .SetValue(cRuntimePermille, RuntimePerMille, RegistryValueKind.DWord)
-                .SetValue(cExclusion, ExclusionTag)
+                With ReqKey
+                    .SetValue(cEdit, EditOnDubleClick.ToString)
+                    .SetValue(cShowPopup, ShowPopup.ToString)
+                    ' This is the only value written as a DWord. Every other value is written as a
+                    ' string.
+                    .SetValue(cRuntimePermille, RuntimePerMille, RegistryValueKind.DWord)
+                    .SetValue(cExclusion, ExclusionTag)
 
-                .SetValue(cUseHttpJolie, UseHTTPJolie.ToString)
-                .SetValue(cUseLocalIP, UseLocalIP.ToString)
-                .SetValue(cIpAddress, If(IpAddress, String.Empty))
-                .SetValue(cPortNum, PortNum.ToString)
+                    .SetValue(cUseHttpJolie, UseHTTPJolie.ToString)
+                    .SetValue(cUseLocalIP, UseLocalIP.ToString)
+                    .SetValue(cIpAddress, If(IpAddress, String.Empty))
+                    .SetValue(cPortNum, PortNum.ToString)
 
-                .SetValue(cDiscIds, DiscIds.ToString)
-                .SetValue(cEasterEggs, EasterEggs.ToString)
-                .SetValue(cCredits, Credits.ToString)
-                .SetValue(cSubtitles, Subtitles.ToString)
-                .SetValue(cAudio, Audio.ToString)
-                .SetValue(cFeatures, Features.ToString)
-                .SetValue(cProdYear, ProdYear.ToString)
-                .SetValue(cRuntime, RunTime.ToString)
-                .SetValue(cInvalidIDs, InvalidIDs.ToString)
-                .SetValue(cOptional, [Optional].ToString)
+                    .SetValue(cDiscIds, DiscIds.ToString)
+                    .SetValue(cEasterEggs, EasterEggs.ToString)
+                    .SetValue(cCredits, Credits.ToString)
+                    .SetValue(cSubtitles, Subtitles.ToString)
+                    .SetValue(cAudio, Audio.ToString)
+                    .SetValue(cFeatures, Features.ToString)
+                    .SetValue(cProdYear, ProdYear.ToString)
+                    .SetValue(cRuntime, RunTime.ToString)
+                    .SetValue(cInvalidIDs, InvalidIDs.ToString)
+                    .SetValue(cOptional, [Optional].ToString)
 
-                .SetValue(cVideo, Video.ToString)
-                .SetValue(cDimensions, Dimensions.ToString)
-                .SetValue(cColor, Color.ToString)
+                    .SetValue(cVideo, Video.ToString)
+                    .SetValue(cDimensions, Dimensions.ToString)
+                    .SetValue(cColor, Color.ToString)
 
-                .SetValue(cDynamic, Dynamic.ToString)
+                    .SetValue(cDynamic, Dynamic.ToString)
 
-                .SetValue(cGenres, Genres.ToString)
-                .SetValue(cCoO, CoO.ToString)
-                .SetValue(cStudios, Studios.ToString)
+                    .SetValue(cGenres, Genres.ToString)
+                    .SetValue(cCoO, CoO.ToString)
+                    .SetValue(cStudios, Studios.ToString)
 
-                ' Nullable ToString gives "True", "False", or an empty string for Nothing, which
-                ' matches what GetThreeState expects.
-                .SetValue(cAccessories, Accessories.ToString)
+                    ' Nullable ToString gives "True", "False", or an empty string for Nothing, which
+                    ' matches what GetThreeState expects.
+                    .SetValue(cAccessories, Accessories.ToString)
 
-                .SetValue(cAction, Action.ToString)
-                .SetValue(cAdult, Adult.ToString)
-                .SetValue(cAdventure, Adventure.ToString)
-                .SetValue(cAnimation, Animation.ToString)
-                .SetValue(cAnime, Anime.ToString)
-                .SetValue(cChildrens, Childrens.ToString)
-                .SetValue(cClassic, Classic.ToString)
-                .SetValue(cComedy, Comedy.ToString)
-                .SetValue(cCrime, Crime.ToString)
-                .SetValue(cDisaster, Disaster.ToString)
-                .SetValue(cDocumentary, Documentary.ToString)
-                .SetValue(cDrama, Drama.ToString)
-                .SetValue(cFamily, Family.ToString)
-                .SetValue(cFantasy, Fantasy.ToString)
-                .SetValue(cFilmNoir, FilmNoir.ToString)
-                .SetValue(cHorror, Horror.ToString)
-                .SetValue(cMartialArts, MartialArts.ToString)
-                .SetValue(cMusic, Music.ToString)
-                .SetValue(cMusical, Musical.ToString)
-                .SetValue(cRomance, Romance.ToString)
-                .SetValue(cScienceFiction, ScienceFiction.ToString)
-                .SetValue(cSpecialInterest, SpecialInterest.ToString)
-                .SetValue(cSports, Sports.ToString)
-                .SetValue(cSuspenseThriller, SuspenseThriller.ToString)
-                .SetValue(cTelevision, Television.ToString)
-                .SetValue(cWar, War.ToString)
-                .SetValue(cWestern, Western.ToString)
-            End With
+                    .SetValue(cAction, Action.ToString)
+                    .SetValue(cAdult, Adult.ToString)
+                    .SetValue(cAdventure, Adventure.ToString)
+                    .SetValue(cAnimation, Animation.ToString)
+                    .SetValue(cAnime, Anime.ToString)
+                    .SetValue(cChildrens, Childrens.ToString)
+                    .SetValue(cClassic, Classic.ToString)
+                    .SetValue(cComedy, Comedy.ToString)
+                    .SetValue(cCrime, Crime.ToString)
+                    .SetValue(cDisaster, Disaster.ToString)
+                    .SetValue(cDocumentary, Documentary.ToString)
+                    .SetValue(cDrama, Drama.ToString)
+                    .SetValue(cFamily, Family.ToString)
+                    .SetValue(cFantasy, Fantasy.ToString)
+                    .SetValue(cFilmNoir, FilmNoir.ToString)
+                    .SetValue(cHorror, Horror.ToString)
+                    .SetValue(cMartialArts, MartialArts.ToString)
+                    .SetValue(cMusic, Music.ToString)
+                    .SetValue(cMusical, Musical.ToString)
+                    .SetValue(cRomance, Romance.ToString)
+                    .SetValue(cScienceFiction, ScienceFiction.ToString)
+                    .SetValue(cSpecialInterest, SpecialInterest.ToString)
+                    .SetValue(cSports, Sports.ToString)
+                    .SetValue(cSuspenseThriller, SuspenseThriller.ToString)
+                    .SetValue(cTelevision, Television.ToString)
+                    .SetValue(cWar, War.ToString)
+                    .SetValue(cWestern, Western.ToString)
+                End With
+            End Using
 
         Catch ex As Exception
             clsError.ShowError(ex)

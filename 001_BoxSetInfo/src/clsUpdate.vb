@@ -115,17 +115,21 @@ Public Class clsUpdate
 
             SR = New StreamReader(str)
 
-            Do While SR.Peek >= 0
-                ' Split() splits on each whitespace character and keeps empty entries, so a line
-                ' with two spaces between its parts yields three tokens and is skipped.
-                Dim Lijn As String() = SR.ReadLine.Split()
+            ' Closing the reader closes the response stream and with it the connection.
+            Using SR
+                Do While SR.Peek >= 0
+                    ' Split() splits on each whitespace character and keeps empty entries, so a line
+                    ' with two spaces between its parts yields three tokens and is skipped.
+                    Dim Lijn As String() = SR.ReadLine.Split()
 
-                If Lijn.Count = 2 Then
-                    ' A duplicate name throws here; lines added before it are kept.
-                    dict.Add(Lijn(0), Lijn(1))
-                    bCreated = True
-                End If
-            Loop
+                    If Lijn.Count = 2 Then
+                        ' A duplicate name throws here; lines added before it are kept.
+                        dict.Add(Lijn(0), Lijn(1))
+                        bCreated = True
+                    End If
+                Loop
+            End Using
+            cWeb.Dispose()
 
         Catch ex As Exception
             Call clsError.ShowError(ex)

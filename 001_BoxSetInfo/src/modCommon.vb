@@ -27,6 +27,7 @@ Module modCommon
 
             If profilerKey IsNot Nothing Then
                 strpath = CType(profilerKey.GetValue("PathFlagSets"), String)
+                profilerKey.Close()
             End If
 
             ' A missing value casts to Nothing, which VB compares equal to String.Empty, so both

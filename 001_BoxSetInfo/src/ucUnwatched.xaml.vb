@@ -47,8 +47,8 @@ Public Class ucUnwatched
 #Region "Private Methods"
 
     Private Sub cmnuFlag_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmnuFlag.Click
-        ' Saved as BoxSetInfo_Unflagged.lst in the flag folder.
-        Call SaveFlags(m_Errors, "BoxSetInfo_Unflagged")
+        ' Saved as BoxSetInfo_Unwatched.lst in the flag folder.
+        Call SaveFlags(m_Errors, "BoxSetInfo_Unwatched")
     End Sub
 
     Private Sub dgData_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles dgData.MouseDoubleClick

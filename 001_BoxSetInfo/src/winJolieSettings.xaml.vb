@@ -13,15 +13,16 @@ Partial Public Class winJolieSettings
         Try
             Dim Errors As New List(Of String)
             Dim ParsedIP As IPAddress = Nothing
+            Dim ParsedPort As Integer
 
             ' Both checks run before anything is saved, so the message lists every problem and no
             ' setting changes unless all pass.
             If Not IPAddress.TryParse(txtIpAddress.Text, ParsedIP) Then Errors.Add("Invalid IP Address")
-            If Not IsNumeric(txtPortNum.Text) Then Errors.Add("Port number must be numeric")
+            If Not Integer.TryParse(txtPortNum.Text, ParsedPort) OrElse ParsedPort < 1 OrElse ParsedPort > IPEndPoint.MaxPort Then Errors.Add("Port number must be a whole number from 1 to 65535")
 
             If Errors.Count = 0 Then
                 clsSettings.IpAddress = txtIpAddress.Text
-                clsSettings.PortNum = CInt(txtPortNum.Text)
+                clsSettings.PortNum = ParsedPort
                 clsSettings.UseHTTPJolie = chkUseJolie.IsChecked.Value
                 clsSettings.UseLocalIP = chkUseLocalIP.IsChecked.Value
                 ' Setting DialogResult closes a dialog shown with ShowDialog.

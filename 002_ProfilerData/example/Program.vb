@@ -18,7 +18,12 @@ Module Program
         Dim Done As New ManualResetEventSlim
         AddHandler Data.RunWorkerCompleted,
             Sub(sender As Object, e As RunWorkerCompletedEventArgs)
-                PrintBoxSets(Data.ProfilerDictionary)
+                If e.Error IsNot Nothing Then
+                    Console.Error.WriteLine(e.Error.Message)
+                    Environment.ExitCode = 1
+                Else
+                    PrintBoxSets(Data.ProfilerDictionary)
+                End If
                 Done.Set()
             End Sub
         Data.Load(args(0), String.Empty)

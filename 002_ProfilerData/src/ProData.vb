@@ -27,29 +27,25 @@ Public Class ProData
     End Sub
 
     ''' <summary>
-    ''' An error stops the reading and keeps what was read up to that point.
+    ''' An error stops the reading; RunWorkerCompleted then carries it in e.Error.
     ''' </summary>
     Protected Overrides Sub OnDoWork(e As DoWorkEventArgs)
-        Try
-            Dim doc As New XmlDocument
-            doc.Load(m_Filename)
-            Dim nodes As XmlNodeList = doc.SelectNodes("/Collection/DVD")
-            Dim lastPercent As Integer = -1
-            For ctr As Integer = 0 To nodes.Count - 1
-                Dim Profile As New clsProfile
-                Profile.SetProfile(nodes(ctr))
-                If m_ImageDirectory <> String.Empty Then Profile.ScanImages(nodes(ctr), m_ImageDirectory)
-                ProfilerDictionary(Profile.ID) = Profile
-                ' Progress is reported only when the percentage changes.
-                Dim percent As Integer = (ctr + 1) * 100 \ nodes.Count
-                If percent <> lastPercent Then
-                    ReportProgress(percent)
-                    lastPercent = percent
-                End If
-            Next
-        Catch ex As Exception
-            clsError.ShowError(ex)
-        End Try
+        Dim doc As New XmlDocument
+        doc.Load(m_Filename)
+        Dim nodes As XmlNodeList = doc.SelectNodes("/Collection/DVD")
+        Dim lastPercent As Integer = -1
+        For ctr As Integer = 0 To nodes.Count - 1
+            Dim Profile As New clsProfile
+            Profile.SetProfile(nodes(ctr))
+            If m_ImageDirectory <> String.Empty Then Profile.ScanImages(nodes(ctr), m_ImageDirectory)
+            ProfilerDictionary(Profile.ID) = Profile
+            ' Progress is reported only when the percentage changes.
+            Dim percent As Integer = (ctr + 1) * 100 \ nodes.Count
+            If percent <> lastPercent Then
+                ReportProgress(percent)
+                lastPercent = percent
+            End If
+        Next
     End Sub
 
 End Class

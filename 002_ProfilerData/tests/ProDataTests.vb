@@ -6,15 +6,22 @@ Imports System.Threading
 Public Class ProDataTests
 
     ''' <summary>
-    ''' Loads the file as MainWindow does and waits for RunWorkerCompleted.
+    ''' Loads the file as MainWindow does and waits for RunWorkerCompleted, which hands back the
+    ''' load's error in Failure.
     ''' </summary>
-    Private Shared Function LoadFile(Filename As String, Progress As ConcurrentBag(Of Integer)) As ProData
+    Private Shared Function LoadFile(Filename As String, Progress As ConcurrentBag(Of Integer), Optional ByRef Failure As Exception = Nothing) As ProData
         Dim Data As New ProData
         Dim Done As New ManualResetEventSlim
+        Dim Completed As RunWorkerCompletedEventArgs = Nothing
         AddHandler Data.ProgressChanged, Sub(sender As Object, e As ProgressChangedEventArgs) Progress.Add(e.ProgressPercentage)
-        AddHandler Data.RunWorkerCompleted, Sub(sender As Object, e As RunWorkerCompletedEventArgs) Done.Set()
+        AddHandler Data.RunWorkerCompleted,
+            Sub(sender As Object, e As RunWorkerCompletedEventArgs)
+                Completed = e
+                Done.Set()
+            End Sub
         Data.Load(Filename, "")
         Assert.True(Done.Wait(TimeSpan.FromSeconds(30)))
+        Failure = Completed.Error
         Return Data
     End Function
 
@@ -36,9 +43,11 @@ Public Class ProDataTests
     End Sub
 
     <Fact>
-    Public Sub LoadOfAFileThatIsNotThereGivesAnEmptyDictionary()
-        Dim Data As ProData = LoadFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xml"), New ConcurrentBag(Of Integer))
+    Public Sub LoadOfAFileThatIsNotThereEndsWithItsErrorAndAnEmptyDictionary()
+        Dim Failure As Exception = Nothing
+        Dim Data As ProData = LoadFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xml"), New ConcurrentBag(Of Integer), Failure)
 
+        Assert.IsType(Of FileNotFoundException)(Failure)
         Assert.Empty(Data.ProfilerDictionary)
     End Sub
 
