@@ -38,12 +38,12 @@ Module NumberExtensions
 
         If (number > 0) Then
             Dim one_to_nineteen() As String = {"zero", "one", "two", "three", "four", "five", "six", "seven", "eight", "nine", "ten", "eleven", "twelve", "thirteen", "fourteen", "fifteen", "sixteen", "seventeen", "eighteen", "nineteen"}
-            Dim twnety_to_ninehgtee() As String = {"zero", "ten", "twenty", "thirty", "forty", "fifty", "sixty", "seventy", "eighty", "ninety"}
+            Dim ten_to_ninety() As String = {"zero", "ten", "twenty", "thirty", "forty", "fifty", "sixty", "seventy", "eighty", "ninety"}
 
             If (number < 20) Then
                 words += one_to_nineteen(number)
             Else
-                words += twnety_to_ninehgtee(number \ 10)
+                words += ten_to_ninety(number \ 10)
                 If (number Mod 10) > 0 Then
                     words += "-" & one_to_nineteen(number Mod 10)
                 End If

@@ -35,7 +35,7 @@ Public Class clsJolie
         Try
             Dim cWeb As WebClient = New WebClient
             cWeb.DownloadString(String.Format("{0}SelectDVDByProfileID?ProfileID={1}&Edit={2}",
-                                              BaseAddress(), Uri.EscapeDataString(ID), clsSettings.EditOnDubleClick))
+                                              BaseAddress(), Uri.EscapeDataString(ID), clsSettings.EditOnDoubleClick))
         Catch ex As Exception
             Call clsError.ShowError(ex)
         End Try

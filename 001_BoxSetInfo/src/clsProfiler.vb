@@ -25,7 +25,7 @@ Public Class clsProfiler
             End If
 
             Dim Arguments As String = Profile.ID
-            If clsSettings.EditOnDubleClick Then Arguments &= " /edit"
+            If clsSettings.EditOnDoubleClick Then Arguments &= " /edit"
             Process.Start(Running(0).MainModule.FileName, Arguments)
 
         Catch ex As Exception

@@ -112,7 +112,7 @@ Public Class clsSettings
     Public Shared Property Video As Boolean
     Public Shared Property [Optional] As Boolean
 
-    Public Shared Property EditOnDubleClick As Boolean
+    Public Shared Property EditOnDoubleClick As Boolean
     Public Shared Property ExclusionTag As String
     Public Shared Property IpAddress As String
     Public Shared Property PortNum As Integer
@@ -202,7 +202,7 @@ Public Class clsSettings
             Using RegKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cRegKey)
 
                 With RegKey
-                    EditOnDubleClick = CBool(.GetValue(cEdit, "False"))
+                    EditOnDoubleClick = CBool(.GetValue(cEdit, "False"))
                     ShowPopup = CBool(.GetValue(cShowPopup, "True"))
                     ' CInt accepts both the DWord that Save writes and a numeric string.
                     RuntimePerMille = CInt(.GetValue(cRuntimePermille, 0))
@@ -287,10 +287,10 @@ Public Class clsSettings
             ' OpenSubKey returns Nothing when the key is absent and does not create it, so Load
             ' must have run first. Otherwise the first SetValue fails and the error is only
             ' reported.
-            Using ReqKey As RegistryKey = Registry.CurrentUser.OpenSubKey(cRegKey, True)
+            Using RegKey As RegistryKey = Registry.CurrentUser.OpenSubKey(cRegKey, True)
 
-                With ReqKey
-                    .SetValue(cEdit, EditOnDubleClick.ToString)
+                With RegKey
+                    .SetValue(cEdit, EditOnDoubleClick.ToString)
                     .SetValue(cShowPopup, ShowPopup.ToString)
                     ' This is the only value written as a DWord. Every other value is written as a
                     ' string.

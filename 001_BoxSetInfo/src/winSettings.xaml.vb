@@ -14,7 +14,7 @@ Partial Public Class winSettings
             clsSettings.Credits = chkCredits.IsChecked.Value
             clsSettings.DiscIds = chkDiscIds.IsChecked.Value
             clsSettings.EasterEggs = chkEasterEggs.IsChecked.Value
-            clsSettings.EditOnDubleClick = chkEdit.IsChecked.Value
+            clsSettings.EditOnDoubleClick = chkEdit.IsChecked.Value
             clsSettings.Features = chkFeatures.IsChecked.Value
             clsSettings.ProdYear = chkProdYear.IsChecked.Value
             clsSettings.RunTime = chkRuntime.IsChecked.Value
@@ -173,7 +173,7 @@ Partial Public Class winSettings
             chkCredits.IsChecked = clsSettings.Credits
             chkDiscIds.IsChecked = clsSettings.DiscIds
             chkEasterEggs.IsChecked = clsSettings.EasterEggs
-            chkEdit.IsChecked = clsSettings.EditOnDubleClick
+            chkEdit.IsChecked = clsSettings.EditOnDoubleClick
             chkFeatures.IsChecked = clsSettings.Features
             chkProdYear.IsChecked = clsSettings.ProdYear
             chkRuntime.IsChecked = clsSettings.RunTime
@@ -238,7 +238,7 @@ Partial Public Class winSettings
         Try
             ' The handler is wired only to CheckBox Click events, so the cast holds for these
             ' senders.
-            SetIncludsionAndExclusion(CType(sender, Controls.CheckBox))
+            SetInclusionAndExclusion(CType(sender, Controls.CheckBox))
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
@@ -255,7 +255,7 @@ Partial Public Class winSettings
     ''' "Children's"). The Contains checks keep a genre from being added twice. Content must be a
     ''' string, and renaming it in XAML changes the stored key.
     ''' </summary>
-    Private Sub SetIncludsionAndExclusion(cb As Controls.CheckBox)
+    Private Sub SetInclusionAndExclusion(cb As Controls.CheckBox)
         Try
             Dim s As String = cb.Content
             ' Indeterminate (Nothing) means exclude, True means include, and False removes the
@@ -288,7 +288,7 @@ Partial Public Class winSettings
         ' Every child of sp1 and sp2 must be a CheckBox. Any other element in these panels makes
         ' the For Each cast throw.
         For Each cb As Controls.CheckBox In sp1.Children
-            ' Same mapping as SetIncludsionAndExclusion: Nothing adds to the exclude list, True to
+            ' Same mapping as SetInclusionAndExclusion: Nothing adds to the exclude list, True to
             ' the include list, and False to neither.
             If cb.IsChecked Is Nothing Then
                 'Exclude

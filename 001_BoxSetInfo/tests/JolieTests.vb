@@ -61,7 +61,7 @@ Public Class JolieTests
 
     <Fact>
     Public Sub SelectProfileAsksForTheProfileAndForEditingAsSet()
-        clsSettings.EditOnDubleClick = True
+        clsSettings.EditOnDoubleClick = True
 
         Dim Received As String = AnswerOnce("OK", Sub() clsJolie.SelectProfile("I0123456789ABCDEF.1"))
 
