@@ -80,10 +80,9 @@ Public Class MainWindow
 			Dim curFeatures As clsFeatures = Profile.Features
 			' Every Boolean property on the features object counts, so new Boolean properties are
 			' picked up without changes here. False comes back when none is set or on error.
-			Dim tp() As PropertyInfo = curFeatures.GetType.GetProperties
-			For Each tpi As PropertyInfo In tp
-				If tpi.PropertyType.Name = "Boolean" Then
-					If CBool(tpi.GetValue(curFeatures)) Then
+			For Each Prop As PropertyInfo In curFeatures.GetType.GetProperties
+				If Prop.PropertyType.Name = "Boolean" Then
+					If CBool(Prop.GetValue(curFeatures)) Then
 						Return True
 					End If
 				End If
@@ -95,58 +94,58 @@ Public Class MainWindow
 
 	Private Sub CheckBoxParentForErrors(ByVal Profile As clsProfile)
 		Try
-			Dim lngList As New List(Of String)
+			Dim ReasonList As New List(Of String)
 			'Mandatory
 			If clsSettings.ProdYear Then
 				Dim lngPy As Integer = CheckProductionYear(Profile)
 				If lngPy < 9999 Then
-					lngList.Add(String.Format("Prod. Year {0}", lngPy))
+					ReasonList.Add(String.Format("Prod. Year {0}", lngPy))
 				End If
 			End If
 
 			If clsSettings.RunTime Then
 				Dim lngRuntime As Integer = CheckRunningTime(Profile)
 				If lngRuntime > 0 Then
-					lngList.Add(String.Format("Runtime: {0} ({1})", lngRuntime, Profile.RunningTime))
+					ReasonList.Add(String.Format("Runtime: {0} ({1})", lngRuntime, Profile.RunningTime))
 				End If
 			End If
 
 			If clsSettings.Features Then
 				If AnyFeatureSet(Profile) Then
-					lngList.Add("Features")
+					ReasonList.Add("Features")
 				End If
 			End If
 
 			If clsSettings.Audio Then
 				If Profile.NumberOfAudiotracks > 0 Then
-					lngList.Add("Audio")
+					ReasonList.Add("Audio")
 				End If
 			End If
 
 			If clsSettings.Subtitles Then
 				If Profile.NumberOfSubtitles > 0 Then
 					' When "Audio" was added just above, both merge into one entry.
-					If lngList.Contains("Audio") Then
-						lngList.Remove("Audio")
-						lngList.Add("Audio and Subtitles")
+					If ReasonList.Contains("Audio") Then
+						ReasonList.Remove("Audio")
+						ReasonList.Add("Audio and Subtitles")
 					Else
-						lngList.Add("Subtitles")
+						ReasonList.Add("Subtitles")
 					End If
 				End If
 			End If
 
 			If clsSettings.Credits Then
 				If Profile.NumberOfCast > 0 Then
-					lngList.Add("Cast")
+					ReasonList.Add("Cast")
 				End If
 				If Profile.NumberOfCrew > 0 Then
-					lngList.Add("Crew")
+					ReasonList.Add("Crew")
 				End If
 			End If
 
 			If clsSettings.EasterEggs Then
 				If Profile.EasterEggs <> String.Empty Then
-					lngList.Add("Easter eggs")
+					ReasonList.Add("Easter eggs")
 				End If
 			End If
 
@@ -154,10 +153,9 @@ Public Class MainWindow
 				If Profile.NumberOfDiscs > 0 Then
 					' Disc IDs are compared only when at least one child ID resolves in g_Dict.
 					If Me.RealNumberOfChildren(Profile) > 0 Then
-						Dim lng2List As New List(Of String)
-						Dim sa() As String = Profile.BoxSetContents
-						For Each i As String In sa
-							Dim s() As String = i.Split("."c)
+						Dim ChildIdList As New List(Of String)
+						For Each ChildId As String In Profile.BoxSetContents
+							Dim s() As String = ChildId.Split("."c)
 							If s.Length > 0 Then
 								Dim ss As String = s(0)
 								' A 17-character ID before the first dot loses its first
@@ -166,33 +164,33 @@ Public Class MainWindow
 								If ss.Length = 17 Then
 									ss = ss.Substring(1, ss.Length - 1)
 								End If
-								lng2List.Add(ss)
+								ChildIdList.Add(ss)
 							End If
 						Next
 
 						' List.Remove drops only the first match, so a child ID listed twice needs
 						' two matching disc sides to be cleared.
-						For Each isc As clsDisc In Profile.Discs
-							Dim ss1 As String = isc.DiscIdSideA
-							Dim ss2 As String = isc.DiscIdSideB
-							If HasData(ss1) Then
-								If lng2List.Contains(ss1) Then
-									lng2List.Remove(ss1)
+						For Each Disc As clsDisc In Profile.Discs
+							Dim SideA As String = Disc.DiscIdSideA
+							Dim SideB As String = Disc.DiscIdSideB
+							If HasData(SideA) Then
+								If ChildIdList.Contains(SideA) Then
+									ChildIdList.Remove(SideA)
 								End If
 							End If
-							If HasData(ss2) Then
-								If lng2List.Contains(ss2) Then
-									lng2List.Remove(ss2)
+							If HasData(SideB) Then
+								If ChildIdList.Contains(SideB) Then
+									ChildIdList.Remove(SideB)
 								End If
 							End If
 						Next
 						' An empty list means every child ID was matched by a disc side, which is
 						' reported in parentheses as "(Discs)".
-						If lng2List.Count = 0 Then
+						If ChildIdList.Count = 0 Then
 							'discs are all valid.
-							lngList.Add("(Discs)")
+							ReasonList.Add("(Discs)")
 						Else
-							lngList.Add("Discs")
+							ReasonList.Add("Discs")
 						End If
 					End If
 				End If
@@ -201,19 +199,18 @@ Public Class MainWindow
 			If clsSettings.InvalidIDs Then
 				Dim NumInvalid As Integer = 0
 				If Profile.NumberOfBoxsetChildren > 0 Then
-					Dim sa() As String = Profile.BoxSetContents
-					For Each i As String In sa
+					For Each ChildId As String In Profile.BoxSetContents
 						' Child IDs missing from g_Dict count as invalid or unused.
-						If Not g_Dict.ContainsKey(i) Then
+						If Not g_Dict.ContainsKey(ChildId) Then
 							NumInvalid += 1
 						End If
 					Next
 				End If
 				' Exactly one reads "One …". More take the word form plus a plural "s".
 				If NumInvalid = 1 Then
-					lngList.Add(String.Format("One {0}", "invalid or unused child ID"))
+					ReasonList.Add(String.Format("One {0}", "invalid or unused child ID"))
 				ElseIf NumInvalid > 1 Then
-					lngList.Add(String.Format("{0} {1}s", NumInvalid.ToWords, "invalid or unused child ID"))
+					ReasonList.Add(String.Format("{0} {1}s", NumInvalid.ToWords, "invalid or unused child ID"))
 				End If
 			End If
 
@@ -222,20 +219,20 @@ Public Class MainWindow
 					If Profile.CountryOfOrigin <> String.Empty _
 					  OrElse Profile.CountryOfOrigin2 <> String.Empty _
 					  OrElse Profile.CountryOfOrigin3 <> String.Empty Then
-						lngList.Add("CoO")
+						ReasonList.Add("CoO")
 					End If
 				End If
 				If clsSettings.Studios Then
 					If Profile.Studios IsNot Nothing Then
 						If Profile.Studios.Count > 0 Then
-							lngList.Add("Studios")
+							ReasonList.Add("Studios")
 						End If
 					End If
 				End If
 				If clsSettings.Genres Then
 					If Profile.Genres IsNot Nothing Then
 						If Profile.Genres.Count > 0 Then
-							lngList.Add("Genres")
+							ReasonList.Add("Genres")
 						End If
 					End If
 				End If
@@ -245,10 +242,10 @@ Public Class MainWindow
 							.FormatFullFrame Or _
 							.FormatLetterBox Or _
 							.Format16X9 Then
-							lngList.Add("Video")
+							ReasonList.Add("Video")
 						Else
 							If .FormatAspectRatio <> String.Empty Then
-								lngList.Add("Video")
+								ReasonList.Add("Video")
 							End If
 						End If
 					End With
@@ -259,7 +256,7 @@ Public Class MainWindow
 						If .Dim2D Or _
 							.Dim3DAnaglyph Or _
 							.Dim3DBluRay Then
-							lngList.Add("Dimensions")
+							ReasonList.Add("Dimensions")
 						End If
 					End With
 				End If
@@ -270,7 +267,7 @@ Public Class MainWindow
 							 .ClrColor Or _
 							 .ClrColorized Or _
 							 .ClrMixed Then
-							lngList.Add("Color")
+							ReasonList.Add("Color")
 						End If
 					End With
 				End If
@@ -281,10 +278,9 @@ Public Class MainWindow
 			End If
 
 			' m_Found counts only parents listed on the Unallowed tab.
-			If lngList.Count > 0 Then
+			If ReasonList.Count > 0 Then
 				m_Found += 1
-				Dim Reason As String = String.Join(", ", lngList.ToArray)
-				Call ucUnallowed.Add(Profile.CollectionNumber, Profile.Title, Reason, Profile)
+				Call ucUnallowed.Add(Profile.CollectionNumber, Profile.Title, String.Join(", ", ReasonList), Profile)
 			End If
 
 		Catch ex As Exception
@@ -298,10 +294,9 @@ Public Class MainWindow
 			' Only children found in g_Dict are counted. Comparing against the declared child
 			' count keeps a parent with any unresolved child ID off this list.
 			If Profile.WatchedBy.Count = 0 Then
-				Dim sa() As String = Profile.BoxSetContents
-				For Each i As String In sa
-					If g_Dict.ContainsKey(i) Then
-						If g_Dict(i).WatchedBy.Count > 0 Then
+				For Each ChildId As String In Profile.BoxSetContents
+					If g_Dict.ContainsKey(ChildId) Then
+						If g_Dict(ChildId).WatchedBy.Count > 0 Then
 							lngNo += 1
 						End If
 					End If
@@ -320,10 +315,9 @@ Public Class MainWindow
 		Try
 			' Children missing from g_Dict are not counted as unwatched.
 			If Profile.WatchedBy.Count > 0 Then
-				Dim sa() As String = Profile.BoxSetContents
-				For Each i As String In sa
-					If g_Dict.ContainsKey(i) Then
-						If g_Dict(i).WatchedBy.Count = 0 Then
+				For Each ChildId As String In Profile.BoxSetContents
+					If g_Dict.ContainsKey(ChildId) Then
+						If g_Dict(ChildId).WatchedBy.Count = 0 Then
 							lngNo += 1
 						End If
 					End If
@@ -346,10 +340,9 @@ Public Class MainWindow
 			' return 1999. If no child resolves in g_Dict, 9999 is returned and nothing is
 			' reported.
 			Dim lngPy As Integer = 9999
-			Dim sa() As String = Profile.BoxSetContents
-			For Each i As String In sa
-				If g_Dict.ContainsKey(i) Then
-					Dim ChildProfile As clsProfile = g_Dict(i)
+			For Each ChildId As String In Profile.BoxSetContents
+				If g_Dict.ContainsKey(ChildId) Then
+					Dim ChildProfile As clsProfile = g_Dict(ChildId)
 					If ChildProfile.ProductionYear < lngPy Then
 						lngPy = ChildProfile.ProductionYear
 					End If
@@ -369,10 +362,9 @@ Public Class MainWindow
 		Dim lngOut As Integer = 0
 		Try
 			Dim lngRt As Integer = 0
-			Dim sa() As String = Profile.BoxSetContents
-			For Each i As String In sa
-				If g_Dict.ContainsKey(i) Then
-					Dim ChildProfile As clsProfile = g_Dict(i)
+			For Each ChildId As String In Profile.BoxSetContents
+				If g_Dict.ContainsKey(ChildId) Then
+					Dim ChildProfile As clsProfile = g_Dict(ChildId)
 					' Children carrying the exclusion tag are left out of the sum. An empty tag
 					' counts every child.
 					If clsSettings.ExclusionTag = String.Empty OrElse Not ChildProfile.Tags.Contains(clsSettings.ExclusionTag) Then
@@ -387,9 +379,9 @@ Public Class MainWindow
 			Else
 				' The tolerance is per mille of the parent runtime. For example, 120 minutes at 50
 				' gives CInt(6.0) = 6, so sums from 114 to 126 pass.
-				Dim PermillePercentage As Integer = CInt(Profile.RunningTime * clsSettings.RuntimePerMille / 1000)
-				If lngRt > (Profile.RunningTime + PermillePercentage) OrElse _
-					lngRt < (Profile.RunningTime - PermillePercentage) Then
+				Dim Tolerance As Integer = CInt(Profile.RunningTime * clsSettings.RuntimePerMille / 1000)
+				If lngRt > (Profile.RunningTime + Tolerance) OrElse _
+					lngRt < (Profile.RunningTime - Tolerance) Then
 					lngOut = lngRt
 				End If
 			End If
@@ -409,8 +401,7 @@ Public Class MainWindow
 			Call ucUnallowed.Clear()
 			Call ucWatched.Clear()
 			Call ucUnwatched.Clear()
-			Dim BoxData As Dictionary(Of String, clsProfile).ValueCollection = g_Dict.Values
-			For Each ProfileValue As clsProfile In BoxData
+			For Each ProfileValue As clsProfile In g_Dict.Values
 				' Only parents with more than one child, included by genre and with fewer than two
 				' media types are examined and counted as filtered.
 				If ProfileValue.NumberOfBoxsetChildren > 1 AndAlso IncludeGenre(ProfileValue) AndAlso ProfileValue.NumberOfMediaTypes < 2 Then
@@ -433,9 +424,8 @@ Public Class MainWindow
 	Private Function RealNumberOfChildren(ByVal Profile As clsProfile) As Integer
 		Dim lngOut As Integer = 0
 		Try
-			Dim sa() As String = Profile.BoxSetContents
-			For Each i As String In sa
-				If g_Dict.ContainsKey(i) Then
+			For Each ChildId As String In Profile.BoxSetContents
+				If g_Dict.ContainsKey(ChildId) Then
 					lngOut += 1
 				End If
 			Next
@@ -446,16 +436,15 @@ Public Class MainWindow
 	End Function
 
 	Private Function GetChildGenres(ByVal Profile As clsProfile) As List(Of String)
-		Dim lng As New List(Of String)
+		Dim ChildGenres As New List(Of String)
 		Try
-			Dim sa() As String = Profile.BoxSetContents
-			For Each i As String In sa
-				If g_Dict.ContainsKey(i) Then
-					Dim cp As clsProfile = g_Dict(i)
-					If cp.Genres IsNot Nothing Then
-						For Each s As String In cp.Genres
-							If Not lng.Contains(s) Then
-								lng.Add(s)
+			For Each ChildId As String In Profile.BoxSetContents
+				If g_Dict.ContainsKey(ChildId) Then
+					Dim ChildProfile As clsProfile = g_Dict(ChildId)
+					If ChildProfile.Genres IsNot Nothing Then
+						For Each s As String In ChildProfile.Genres
+							If Not ChildGenres.Contains(s) Then
+								ChildGenres.Add(s)
 							End If
 						Next
 					End If
@@ -464,7 +453,7 @@ Public Class MainWindow
 		Catch ex As Exception
 			ShowError(ex)
 		End Try
-		Return lng
+		Return ChildGenres
 	End Function
 
 	Private Function IncludeGenre(ByVal Profile As clsProfile) As Boolean
@@ -506,10 +495,10 @@ Public Class MainWindow
 				clsSettings.UseHTTPJolie = False
 			End If
 			' The settings window is shown hidden so GenerateLists runs without a visible dialog.
-			Dim jc As New winSettings With {.Visibility = Windows.Visibility.Hidden}
-			jc.Show()
-			jc.GenerateLists()
-			jc.Close()
+			Dim SettingsWin As New winSettings With {.Visibility = Windows.Visibility.Hidden}
+			SettingsWin.Show()
+			SettingsWin.GenerateLists()
+			SettingsWin.Close()
 			' The popup setting is written back from the menu after the settings window has been
 			' opened and closed.
 			clsSettings.ShowPopup = CBool(mnuPopup.IsChecked)
