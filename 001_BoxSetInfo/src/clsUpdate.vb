@@ -63,7 +63,7 @@ Public Class clsUpdate
 
         Dim parts() As String = assembly.FullName.Split(","c)
         Dim ProgName As String = parts(0)
-        'Shave off all after second dot
+        'Keep major, minor and build; shave off the revision
         parts = parts(1).Split("="c)(1).Split("."c)
 
         Dim CurrentVersion As String = String.Join(".", {parts(0), parts(1), parts(2)})
@@ -102,18 +102,18 @@ Public Class clsUpdate
             'Load the list from website
             Dim cWeb As WebClient = New WebClient
             Dim SR As StreamReader
-            Dim str As Stream
+            Dim ResponseStream As Stream
 
             Try
                 'Trick to circumvent 404 error for bots
                 cWeb.Headers.Add("User-Agent: Other")
-                str = cWeb.OpenRead(VersionFile)
+                ResponseStream = cWeb.OpenRead(VersionFile)
 
             Catch ex As Exception
                 Return False
             End Try
 
-            SR = New StreamReader(str)
+            SR = New StreamReader(ResponseStream)
 
             ' Closing the reader closes the response stream and with it the connection.
             Using SR

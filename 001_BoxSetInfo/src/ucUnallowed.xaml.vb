@@ -14,8 +14,7 @@ Public Class ucUnallowed
     Public Sub Add(CollNr As Int32, Name As String, Errors As String, Profile As ProfilerData.clsProfile)
 
         Try
-            Dim S As clsBoxErrors = New clsBoxErrors(CollNr, Name, Errors, Profile)
-            m_Errors.Add(S)
+            m_Errors.Add(New clsBoxErrors(CollNr, Name, Errors, Profile))
 
         Catch ex As Exception
             Call clsError.ShowError(ex)
@@ -74,18 +73,12 @@ Public Class ucUnallowed
     Public Sub Show()
 
         Try
-
-            Try
-                ' The List raises no change notifications, so the source is cleared first to force
-                ' the grid to re-read it.
-                dgData.ItemsSource = Nothing
-                dgData.ItemsSource = m_Errors
-                ' Disabling the menu stops an empty list from being saved from here.
-                cmnuFlag.IsEnabled = (dgData.Items.Count > 0)
-
-            Catch ex As Exception
-                Call clsError.ShowError(ex)
-            End Try
+            ' The List raises no change notifications, so the source is cleared first to force
+            ' the grid to re-read it.
+            dgData.ItemsSource = Nothing
+            dgData.ItemsSource = m_Errors
+            ' Disabling the menu stops an empty list from being saved from here.
+            cmnuFlag.IsEnabled = (dgData.Items.Count > 0)
 
         Catch ex As Exception
             Call clsError.ShowError(ex)

@@ -13,8 +13,7 @@ Public Class ucWatched
     Public Sub Add(CollNr As Int32, Name As String, Errors As String, Profile As ProfilerData.clsProfile)
 
         Try
-            Dim S As clsBoxErrors = New clsBoxErrors(CollNr, Name, Errors, Profile)
-            m_Errors.Add(S)
+            m_Errors.Add(New clsBoxErrors(CollNr, Name, Errors, Profile))
 
         Catch ex As Exception
             Call clsError.ShowError(ex)

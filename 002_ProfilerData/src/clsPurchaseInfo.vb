@@ -80,8 +80,8 @@ Public Class clsPurchaseInfo
             If PurchaseInfo Is Nothing Then
                 Return
             End If
-            Dim PurchasePrice As XmlNode = PurchaseInfo.SelectSingleNode("PurchasePrice")
-            Dim GiftFrom As XmlNode = PurchaseInfo.SelectSingleNode("GiftFrom")
+            Dim PurchasePriceNode As XmlNode = PurchaseInfo.SelectSingleNode("PurchasePrice")
+            Dim GiftFromNode As XmlNode = PurchaseInfo.SelectSingleNode("GiftFrom")
             Me.PurchasePlace = GetValue(PurchaseInfo, "PurchasePlace")
             Me.PurchasePlaceType = GetValue(PurchaseInfo, "PurchasePlaceType")
             Me.PurchasePlaceWebsite = GetValue(PurchaseInfo, "PurchasePlaceWebsite")
@@ -92,14 +92,13 @@ Public Class clsPurchaseInfo
             ' before price and gift giver are set.
             Me.ReceivedAsGift = GetFlag(PurchaseInfo, "ReceivedAsGift")
             Dim amount As New clsAmount
-            amount.SetAmount(PurchasePrice)
+            amount.SetAmount(PurchasePriceNode)
             Me.PurchasePrice = amount
             amount.Dispose()
             amount = Nothing
             ' A missing GiftFrom element or attribute gives an empty name. Index 0 holds the first
             ' name and index 1 the last name.
-            Dim fm As String() = New String() {GetAttribute(GiftFrom, "FirstName"), GetAttribute(GiftFrom, "LastName")}
-            Me.GiftFrom = fm
+            Me.GiftFrom = New String() {GetAttribute(GiftFromNode, "FirstName"), GetAttribute(GiftFromNode, "LastName")}
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
