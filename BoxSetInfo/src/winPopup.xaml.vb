@@ -38,8 +38,8 @@ Partial Public Class winPopup
             ' Empty notes give one blank entry.
             Dim Errors() As String = BoxErrors.Notes.Split(","c)
 
-            For Each Error1 As String In Errors
-                lstErrors.Items.Add(Error1.Trim)
+            For Each ErrorText As String In Errors
+                lstErrors.Items.Add(ErrorText.Trim)
             Next
 
             Title = BoxErrors.Profile.Title
